@@ -696,7 +696,7 @@ Public Class ControlDatosLib
                         ' skipped.
                         Dim CodigosLinea() As String = Split(Per(i), vbTab)
 
-                        For j = numColumFech To Me.DT_Datos_Series.Rows.Count - 1
+                        For j = numColumFech To Me.DT_Datos_Series.Rows.Count - 1 + numColumFech
                             If i = 1 Then Me.DT_Datos_Codigos.Rows.Add()
                             Me.DT_Datos_Codigos.Rows(j - numColumFech)(i - 1) = CodigosLinea(j)
                         Next
@@ -727,7 +727,7 @@ Public Class ControlDatosLib
 
                         Dim CodigosLinea() As String = Split(Per(i), vbTab)
 
-                        For j = numColumFech To Me.DT_Datos_Series_Obs.Rows.Count - 1
+                        For j = numColumFech To Me.DT_Datos_Series_Obs.Rows.Count - 1 + numColumFech
                             If i = 1 Then Me.DT_Datos_CodigosObserv.Rows.Add()
 
                             Me.DT_Datos_CodigosObserv.Rows(j - numColumFech)(i - 1) = CodigosLinea(j)
