@@ -460,9 +460,9 @@ Public Class ControlDatosLib
             ' the date-format dialog.
             Cod_fec_Refresh = CodFecha : Cod_fecObs_Refresh = CodFecha_Obs
             If observed = False Then
-                ' A non-negative code is the total column count of each SERIES line. With
+                ' A positive code is the total column count of each SERIES line. With
                 ' CONFIGTABLA 5 and NUMEROSERIES 3, the first 2 columns are X values.
-                If CodFecha >= 0 Then
+                If CodFecha > 0 Then
                     numColumFech = CodFecha - numResult
                     TipoSerie = TipoSeries.SerieString
                 Else
@@ -642,6 +642,7 @@ Public Class ControlDatosLib
 
                         Case Else
                             MsgBox("No coinciden las líneas de códigos de <CODELEMENTOS> con el número de títulos (desplegables). No se utilizarán estos códigos.")
+                            Per = Nothing
 
                     End Select
                 End If

@@ -43,6 +43,25 @@ Public Class LecturaTests
     End Sub
 
     <Fact>
+    Public Sub CodigosQueNoCoincidenSeSustituyenPorLosDeLosNombres()
+        Assert.Single(Leer(0, Simulado(Etiqueta("CODELEMENTOS", "0" & vbTab & "0" & vbTab & "12" & vbTab & "12" & vbTab & "30")), Aceptar))
+
+        Assert.True(Datos.LecturaCorrecta)
+        Assert.Equal({1, 1, 2}, Datos.DameContenidoCodigos.Rows.Cast(Of DataRow).Select(Function(r) r(0)))
+        Assert.Equal({1, 2, 3}, Datos.DameContenidoCodigos.Rows.Cast(Of DataRow).Select(Function(r) r(1)))
+    End Sub
+
+    <Fact>
+    Public Sub ConfigTablaCeroNumeraLasAbcisas()
+        Leer(0, Archivo("cero.txt", "<NUMEROSERIES>2</NUMEROSERIES>", "<CONFIGTABLA>0</CONFIGTABLA>", Etiqueta("TITULOS", """S1""" & vbTab & """S2"""),
+                        Etiqueta("SERIES", "1" & vbTab & "2", "3" & vbTab & "4")))
+
+        Assert.True(Datos.LecturaCorrecta)
+        Assert.Equal({1.0, 2.0}, Datos.DameLeyendaX(0))
+        Assert.Equal({"2", "4"}, Datos(1))
+    End Sub
+
+    <Fact>
     Public Sub LeeFechasDeEtiquetasYValoresDeSeriesTabla()
         Archivo("valores.txt", "1.5" & vbTab & "10", "2" & vbTab & "20", "2.5" & vbTab & "30")
         Leer(0, Archivo("tabla.txt", "<NUMEROSERIES>2</NUMEROSERIES>", "<CONFIGTABLA>-11</CONFIGTABLA>",
@@ -62,7 +81,8 @@ Public Class LecturaTests
         Dim simulado = Archivo("sim.txt", "<NUMEROSERIES>2</NUMEROSERIES>", "<CONFIGTABLA>-11</CONFIGTABLA>", Etiqueta("TITULOS", """S1""" & vbTab & """S2"""),
                                "<ANIINI>2000</ANIINI>", "<MESINI>1</MESINI>", "<ANIFIN>2000</ANIFIN>", "<MESFIN>2</MESFIN>", Etiqueta("SERIES", "1" & vbTab & "3", "2" & vbTab & "4"))
         Dim observado = Function(configTabla As String, columnas As String) Archivo("obs.txt", "<NUMEROSERIES>1</NUMEROSERIES>", "<CONFIGTABLA>" & configTabla & "</CONFIGTABLA>",
-                                Etiqueta("TITULOS", """Mes""" & vbTab & """Año""" & vbTab & """O1"""), Etiqueta("SERIES", columnas & vbTab & "5.5", columnas & vbTab & "6"))
+                                Etiqueta("TITULOS", """Mes""" & vbTab & """Año""" & vbTab & """O1"""), Etiqueta("CODELEMENTOS", "0" & vbTab & "0" & vbTab & "7"),
+                                Etiqueta("SERIES", columnas & vbTab & "5.5", columnas & vbTab & "6"))
         Leer(0, simulado)
 
         Leer(1, observado("-2", "2" & vbTab & "2000"))
@@ -70,8 +90,8 @@ Public Class LecturaTests
         Assert.Equal({"1", "2"}, Datos(0))
         Assert.Equal({"5.5", "6"}, Datos(2))
         Assert.Equal("O1", Datos.DameContenidoDespleg_obs.Rows(0)(0))
-        Assert.Equal({"O1"}, Datos.DameEtiquetasDespleg_Obs.Select(Function(e) Datos.DameContenidoDespleg_obs.Rows(0)(e)))
-        Assert.Equal(1, Datos.DameContenidoCodigosObs.Rows(0)(0))
+        Assert.Equal({"Series"}, Datos.DameEtiquetasDespleg_Obs)
+        Assert.Equal(7, Datos.DameContenidoCodigosObs.Rows(0)(0))
         Assert.Equal(#2/1/2000#, Datos.DameLeyendaX(2)(0))
 
         ' One X column (year) does not match the two of the simulated month and year.
