@@ -16,12 +16,11 @@ Namespace Microsoft.Office.Interop.Excel
     Public Class Workbooks
         Public Function Open(ByVal ruta As String) As Workbook
             If Not IO.File.Exists(ruta) Then Throw New IO.FileNotFoundException("No se encuentra el libro.", ruta)
-            Return New Workbook With {.FullName = ruta}
+            Return New Workbook
         End Function
     End Class
 
     Public Class Workbook
-        Public Property FullName As String
     End Class
 
 End Namespace
