@@ -9,11 +9,11 @@ Public MustInherit Class Ayudas
 
     Protected Sub New()
         Directory.CreateDirectory(Carpeta)
-        For Each plantilla In {"bdAQT.0", "gdgescal0.mdb", "gdgescal0.xls"}
-            If Path.GetFullPath(AppDomain.CurrentDomain.BaseDirectory).TrimEnd(Path.DirectorySeparatorChar) <> Application.StartupPath Then
+        If Path.GetFullPath(AppDomain.CurrentDomain.BaseDirectory).TrimEnd(Path.DirectorySeparatorChar) <> Application.StartupPath Then
+            For Each plantilla In {"bdAQT.0", "gdgescal0.mdb", "gdgescal0.xls"}
                 File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, plantilla), Path.Combine(Application.StartupPath, plantilla), True)
-            End If
-        Next
+            Next
+        End If
     End Sub
 
     ''' <summary>Writes the lines with CR LF into the scenario folder; the path is joined with "\", as the host's are.</summary>
