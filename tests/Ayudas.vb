@@ -9,6 +9,10 @@ Public MustInherit Class Ayudas
 
     Protected Sub New()
         Directory.CreateDirectory(Carpeta)
+    End Sub
+
+    ''' <summary>Copies the templates once for the whole run.</summary>
+    Shared Sub New()
         If Path.GetFullPath(AppDomain.CurrentDomain.BaseDirectory).TrimEnd(Path.DirectorySeparatorChar) <> Application.StartupPath Then
             For Each plantilla In {"bdAQT.0", "gdgescal0.mdb", "gdgescal0.xls"}
                 File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, plantilla), Path.Combine(Application.StartupPath, plantilla), True)
