@@ -232,7 +232,7 @@ Public Class ControlDatosLib
     End Sub
     ''' <summary>
     ''' A simulated read clears both simulated and observed tables. An observed read clears only the
-    ''' observed series table and labels.
+    ''' observed tables and labels.
     ''' </summary>
     Public Sub LecturaDetallada(Optional ByVal observed As Boolean = False)
 
@@ -245,7 +245,7 @@ Public Class ControlDatosLib
             DT_Datos_Series_Obs = New DataTable : DT_Datos_CodigosObserv = New DataTable : DT_GarantiasObserv = New DataTable : etiqDesplegables_Obs = Nothing
             SerieTabla_Obs = False
         Else
-            DT_Datos_Series_Obs = New DataTable : etiqDesplegables_Obs = Nothing
+            DT_Datos_Series_Obs = New DataTable : DT_Datos_CodigosObserv = New DataTable : DT_GarantiasObserv = New DataTable : etiqDesplegables_Obs = Nothing
             SerieTabla_Obs = False
         End If
         Dim Paso(), Per(), Generic() As String
@@ -772,6 +772,7 @@ Fechas_Leidas:
             ' 11/2000 to 2/2001 gives 11/2000, 12/2000, 1/2001 and 2/2001.
             If CodFecha = -14 Then
                 Dim Anibucle As Integer = Aniini, Mesbucle As Integer = mesini
+                ReDim vectMeses(0)
                 vectMeses(0) = Mesbucle & "/" & Anibucle
                 Mesbucle += 1
                 ' In this single-line If, both statements run only when the month passes 12.
@@ -1448,6 +1449,12 @@ Fechas_Leidas:
             mBDexportar.CerrarBDA()
         Catch ex As Exception
             MsgBox("Se ha producido un error al escribir los resultados en la base de datos.", MsgBoxStyle.Critical)
+            ' The temporary table is dropped, where it was made, so that the next export can make it.
+            Try
+                mBDexportar.InserSQL("DROP TABLE ResulMensualHistor2;")
+            Catch
+            End Try
+            mBDexportar.CerrarBDA()
             FormAvisos.Close()
             Exit Sub
         End Try
@@ -1744,7 +1751,7 @@ Fechas_Leidas:
 
             nuevoreg("Elemento") = Elemento(2)
             Try
-                If Elemento(3) = "" Or Elemento(3) = "-" Or Elemento(3) = "N,D," Then Elemento(3) = "-999" Else nuevoreg("Valor") = Elemento(3)
+                If Elemento(3) = "" Or Elemento(3) = "-" Or Elemento(3) = "N,D," Then nuevoreg("Valor") = "-999" Else nuevoreg("Valor") = Elemento(3)
             Catch ex As Exception
                 FormAvisos.Visible = False
                 MsgBox("Ha habido algún error en el 'valor' del archivo " & fileCal)
@@ -1786,12 +1793,23 @@ Fechas_Leidas:
 
         End Using
 
-        mcBDA.AbrirBDA()
-        ' Appended through a temporary Calidad2 table that is dropped afterwards.
-        mcBDA.InserSQL("SELECT * INTO [Calidad2] FROM [Text;Database=" & rutaEscenario & "].[calidad_GD.csv]")
-        mcBDA.InserSQL("INSERT INTO Calidad SELECT * FROM Calidad2;")
-        mcBDA.InserSQL("DROP TABLE Calidad2;")
-        mcBDA.CerrarBDA()
+        Try
+            mcBDA.AbrirBDA()
+            ' Appended through a temporary Calidad2 table that is dropped afterwards.
+            mcBDA.InserSQL("SELECT * INTO [Calidad2] FROM [Text;Database=" & rutaEscenario & "].[calidad_GD.csv]")
+            mcBDA.InserSQL("INSERT INTO Calidad SELECT * FROM Calidad2;")
+            mcBDA.InserSQL("DROP TABLE Calidad2;")
+            mcBDA.CerrarBDA()
+        Catch ex As Exception
+            FormAvisos.Visible = False
+            MsgBox("Ha habido un error al escribir " & eti & " en la base de datos.", MsgBoxStyle.Critical)
+            Try
+                mcBDA.InserSQL("DROP TABLE Calidad2;")
+            Catch
+            End Try
+            mcBDA.CerrarBDA()
+            Exit Function
+        End Try
         Try
             File.Delete("" & rutaEscenario & "\calidad_GD.csv")
         Catch ex As Exception

@@ -52,6 +52,15 @@ Public Class ExportarTests
 
         Responder(Sub() Datos.ExportarResultsToBD(True, New List(Of Integer) From {12}), Pulsar("CB_Demandas", "BT_Exportar"))
         Assert.Equal({"1 4 2000 12 1.5 3 0", "1 4 2001 1 2.5 3 0", "5 4 2000 12 3 4 0", "5 4 2001 1 6 4 0"}, Filas(bd))
+
+        ' A table of another column count fails the export; once it is mended, the next goes through.
+        bd.InserSQL("ALTER TABLE ResulMensualHistor ADD COLUMN Extra INTEGER")
+        bd.CerrarBDA()
+        Assert.Single(Responder(Sub() Datos.ExportarResultsToBD(False, New List(Of Integer) From {12})))
+        bd.InserSQL("ALTER TABLE ResulMensualHistor DROP COLUMN Extra")
+        bd.CerrarBDA()
+        Responder(Sub() Datos.ExportarResultsToBD(False, New List(Of Integer) From {12}))
+        Assert.Equal({"1 4 2000 12 1.5 3 0", "1 4 2001 1 2.5 3 0"}, Filas(bd))
     End Sub
 
     <Fact>

@@ -32,6 +32,13 @@ Public Class GraficoDinamicoTests
         Dim avisos = Responder(Sub() Datos.GenerarGD(), Sub(f) f.DialogResult = DialogResult.No, Escribir("Escenario A"), Aceptar)
         Assert.Equal(3, avisos.Count)
         Assert.Equal({"Fosfatos 2000-12-01 E2 0.5 Escenario A", "DBO5 2000-10-01 E1 2.25 Observado"}, Calidad())
+
+        ' A Calidad of another column count fails the update with a message and no table left behind.
+        Dim bd As New EditorBDA(Path.Combine(Carpeta, "gdgescal.mdb"), 1)
+        bd.InserSQL("ALTER TABLE Calidad ADD COLUMN Extra TEXT")
+        bd.CerrarBDA()
+        Assert.Equal(3, Responder(Sub() Datos.GenerarGD(), Sub(f) f.DialogResult = DialogResult.No, Escribir("Escenario A"), Aceptar).Count)
+        Assert.Equal({"Calidad"}, bd.DameTablasBD().Rows.Cast(Of DataRow).Select(Function(r) r("TABLE_NAME")))
     End Sub
 
     <Fact>

@@ -74,6 +74,15 @@ Public Class LecturaTests
         Assert.Equal({"2000", "2000", "2001"}, Enumerable.Range(0, 3).Select(Function(i) fechas(1, i)))
         Assert.Equal({"10", "20", "30"}, Datos(1))
         Assert.Equal({"Mes", "Año"}, Datos.DameTitulosAcumula)
+
+        ' Code -14 also labels the months; a second read gives the same labels.
+        Dim meses = Archivo("meses.txt", "<NUMEROSERIES>2</NUMEROSERIES>", "<CONFIGTABLA>-14</CONFIGTABLA>", Etiqueta("TITULOS", """S1""" & vbTab & """S2"""),
+                            Etiqueta("CODELEMENTOS", "4" & vbTab & "5"), "<VALORESX>1" & vbTab & "2</VALORESX>", "<SERIESTABLA>""valores.txt""</SERIESTABLA>",
+                            "<ANIINI>2000</ANIINI>", "<MESINI>11</MESINI>", "<ANIFIN>2001</ANIFIN>", "<MESFIN>1</MESFIN>")
+        Leer(0, meses)
+        Leer(0, meses)
+        Assert.True(Datos.LecturaCorrecta)
+        Assert.Equal({"11/2000", "12/2000", "1/2001"}, Datos.DameVetorMeses)
     End Sub
 
     <Fact>
@@ -93,6 +102,11 @@ Public Class LecturaTests
         Assert.Equal({"Series"}, Datos.DameEtiquetasDespleg_Obs)
         Assert.Equal(7, Datos.DameContenidoCodigosObs.Rows(0)(0))
         Assert.Equal(#2/1/2000#, Datos.DameLeyendaX(2)(0))
+
+        ' Read again, it replaces the observed codes.
+        Leer(1, observado("-2", "2" & vbTab & "2000"))
+        Assert.True(Datos.LecturaCorrecta)
+        Assert.Equal(1, Datos.DameContenidoCodigosObs.Rows.Count)
 
         ' One X column (year) does not match the two of the simulated month and year.
         Assert.Single(Leer(1, observado("-1", "2000"), Aceptar))
