@@ -658,7 +658,7 @@ Public Class ControlDatosLib
                 End Select
             End If
 
-111:        For i = 1 To contador
+            For i = 1 To contador
                 ' Adds one Int32 code column per dropdown, named Cod_1, Cod_2 and so on.
                 Dim newCols = New DataColumn("Cod_" & i, Type.GetType("System.Int32"))
                 If observed = False Then DT_Datos_Codigos.Columns.Add(newCols)
@@ -761,12 +761,11 @@ Public Class ControlDatosLib
                 If ElemString <> "False" And ElemString <> "" Then mesfin = Convert.ToInt32(ElemString) Else GoTo Faltan_Datos_Fechas
                 GoTo Fechas_Leidas
 Faltan_Datos_Fechas:
-214:            MsgBox("Falta información relativa a la Fecha.", MsgBoxStyle.Critical, "Atención")
+                MsgBox("Falta información relativa a la Fecha.", MsgBoxStyle.Critical, "Atención")
                 LectCorrecta = False
                 Exit Sub
 
 Fechas_Leidas:
-215:
             End If
             ' Builds month/year labels from the start month to the end month, both included.
             ' 11/2000 to 2/2001 gives 11/2000, 12/2000, 1/2001 and 2/2001.
@@ -815,7 +814,7 @@ Fechas_Leidas:
 
             End If
 
-423:        LecturaValores(observed)
+            LecturaValores(observed)
         Else
                 MsgBox("No se ha podido leer el archivo. Puede que haya algún error en las etiquetas.", MsgBoxStyle.Critical, "Atención")
                 LectCorrecta = False
@@ -1167,7 +1166,7 @@ Fechas_Leidas:
                         End If
 
                     End While
-21:                 If iterr <> Lineas.Length Then
+                    If iterr <> Lineas.Length Then
                         MsgBox("No coinciden las fechas con la longitud de las series.", vbCritical, "Atención")
                         Me.LectCorrecta = False
                         Exit Sub
