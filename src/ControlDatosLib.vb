@@ -1394,11 +1394,11 @@ Fechas_Leidas:
                             ' TipoDato from column 2.
                             If tbCodigos.Rows(i)(0) = 40 Then
                                 For j = 0 To Serie.Length - 1
-                                    HidSw.WriteLine($"{tbCodigos.Rows(i)(2)}{originalListSeparator}{Me.CodEscenario}{originalListSeparator}{FechaLey(1, j)}{originalListSeparator}{FechaLey(0, j)}{originalListSeparator}{Serie(j)}{originalListSeparator}{302}{originalListSeparator}{0}")
+                                    HidSw.WriteLine($"{tbCodigos.Rows(i)(2)}{originalListSeparator}{Me.CodEscenario}{originalListSeparator}{FechaLey(1, j)}{originalListSeparator}{FechaLey(0, j)}{originalListSeparator}{Serie(j)}{originalListSeparator}302{originalListSeparator}0")
                                 Next
                             Else
                                 For j = 0 To Serie.Length - 1
-                                    HidSw.WriteLine($"{tbCodigos.Rows(i)(1)}{originalListSeparator}{Me.CodEscenario}{originalListSeparator}{FechaLey(1, j)}{originalListSeparator}{FechaLey(0, j)}{originalListSeparator}{Serie(j)}{originalListSeparator}{tbCodigos.Rows(i)(2)}{originalListSeparator}{0}")
+                                    HidSw.WriteLine($"{tbCodigos.Rows(i)(1)}{originalListSeparator}{Me.CodEscenario}{originalListSeparator}{FechaLey(1, j)}{originalListSeparator}{FechaLey(0, j)}{originalListSeparator}{Serie(j)}{originalListSeparator}{tbCodigos.Rows(i)(2)}{originalListSeparator}0")
                                 Next
                             End If
 
@@ -1416,7 +1416,7 @@ Fechas_Leidas:
 
 
                         For j = 0 To Serie.Length - 1
-                            HidSw.WriteLine($"{tbCodigos.Rows(i)(0)}{originalListSeparator}{Me.CodEscenario}{originalListSeparator}{FechaLey(1, j)}{originalListSeparator}{FechaLey(0, j)}{originalListSeparator}{Serie(j)}{originalListSeparator}{tbCodigos.Rows(i)(1)}{originalListSeparator}{0}")
+                            HidSw.WriteLine($"{tbCodigos.Rows(i)(0)}{originalListSeparator}{Me.CodEscenario}{originalListSeparator}{FechaLey(1, j)}{originalListSeparator}{FechaLey(0, j)}{originalListSeparator}{Serie(j)}{originalListSeparator}{tbCodigos.Rows(i)(1)}{originalListSeparator}0")
                         Next
 
                     Next
