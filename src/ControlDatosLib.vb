@@ -836,8 +836,7 @@ Fechas_Leidas:
                 Resumen = Me.LectorComand.DameValor("SERIES", 0)
                 ' Drops two characters at each end of the SERIES content.
                 Resumen = Resumen.Remove(0, 2)
-                Dim [long] As Integer = Resumen.Length
-                Resumen = Resumen.Remove([long] - 2, 2)
+                Resumen = Resumen.Remove(Resumen.Length - 2, 2)
             Catch ex As Exception
                 MsgBox("Ha habido un error en la lectura de la etiquieta SERIES", MsgBoxStyle.Critical, "Atención")
                 LectCorrecta = False
@@ -1621,7 +1620,6 @@ Fechas_Leidas:
 
     Public Function CrearBDnuevoGD(Optional ByVal nuevo As Boolean = True) As Boolean
 
-        Dim resultOK As Boolean = False
         If nuevo Then
             'Se copia la BD que ya existe con la estructura correcta.
             Try
@@ -1644,12 +1642,10 @@ Fechas_Leidas:
             If Not EscribeBD("" & rutaEscenario & "\calidad.csv", Eti) Then
                 Return False
             Else
-                resultOK = True
+                Return True
             End If
 
         End If
-
-        Return resultOK
     End Function
 
     ''' <summary>
@@ -1657,8 +1653,6 @@ Fechas_Leidas:
     ''' Tipo values stay.
     ''' </summary>
     Public Function EscribeBD(ByVal fileCal As String, ByVal eti As String) As Boolean
-        Dim resultOk As Boolean = False
-        Dim VectCalidad() As String
         Dim nuevoreg As DataRow
         mAvisos.MensajeLabel = "Escribiendo " & eti & " en base de datos..."
         FormAvisos.Visible = True
@@ -1686,7 +1680,6 @@ Fechas_Leidas:
         Catch ex As Exception
             FormAvisos.Visible = False
             MsgBox("Compruebe que existe el archivo " & fileCal & " y que tiene el formato adecuado.", MsgBoxStyle.Critical)
-            resultOk = False
             Exit Function
         End Try
 
@@ -1820,12 +1813,10 @@ Fechas_Leidas:
 
         End Try
         mcBDA = Nothing
-        resultOk = True
-        Return resultOk
+        Return True
     End Function
 
     Public Function BDObservados() As Boolean
-        Dim resultOk As Boolean = False
         FormAvisos.Visible = False
         ' Cancelling, which gives an empty answer, skips observed data and still counts as
         ' success.
@@ -1842,12 +1833,10 @@ Fechas_Leidas:
                 If Not EscribeBD("" & rutaEscenario & "\" & respuesta, "Observado") Then Return False
             End If
         End If
-        resultOk = True
-        Return resultOk
+        Return True
     End Function
 
     Public Function CrearExcel() As Boolean
-        Dim reult As Boolean = False
         mAvisos.MensajeLabel = "Creando Excel..."
         FormAvisos.Visible = True
 
@@ -1881,9 +1870,8 @@ Fechas_Leidas:
             MsgBox("Ha habido un problema durante la creación del Gráfico Dinámico.")
             Exit Function
         End Try
-        reult = True
 
-        Return reult
+        Return True
     End Function
 
 #End Region
