@@ -1382,7 +1382,7 @@ Fechas_Leidas:
             If fromEvalHid = False Then
                 ' Code-table row i is paired with series i, so the row order must follow the
                 ' series order. Year and month come from rows 1 and 0 of the separated X axis.
-                Using HidSw As New StreamWriter("" & Path.Combine(Me.rutaEscenario, "exportar.csv"), False, System.Text.Encoding.Default)
+                Using HidSw As New StreamWriter(Path.Combine(Me.rutaEscenario, "exportar.csv"), False, System.Text.Encoding.Default)
                     HidSw.WriteLine("CodElemento" & originalListSeparator & "CodEscenario" & originalListSeparator & "Annio" & originalListSeparator & "Mes" & originalListSeparator & "Valor" & originalListSeparator & "TipoDato" & originalListSeparator & "CodDato")
                     For i = 0 To tbCodigos.Rows.Count - 1
                         If listCodigos.Contains(tbCodigos.Rows(i)(0)) Then
@@ -1407,7 +1407,7 @@ Fechas_Leidas:
             Else
                 ' Here every series is exported, with the element code from column 0 and TipoDato
                 ' from column 1.
-                Using HidSw As New StreamWriter("" & Path.Combine(Me.rutaEscenario, "exportar.csv"), False, System.Text.Encoding.Default)
+                Using HidSw As New StreamWriter(Path.Combine(Me.rutaEscenario, "exportar.csv"), False, System.Text.Encoding.Default)
                     HidSw.WriteLine("CodElemento" & originalListSeparator & "CodEscenario" & originalListSeparator & "Annio" & originalListSeparator & "Mes" & originalListSeparator & "Valor" & originalListSeparator & "TipoDato" & originalListSeparator & "CodDato")
                     For i = 0 To tbCodigos.Rows.Count - 1
                         Dim Serie() As String = Me.DameSerie(i)
@@ -1430,7 +1430,7 @@ Fechas_Leidas:
         mAvisos.MensajeLabel = "Exportando resultados a la Base de Datos..."
         ' The section name must match the CSV file name. Values are written with "." decimals and
         ' the delimiter is the user's original list separator, which is what this file declares.
-        Using StrWIni As New StreamWriter("" & Me.rutaEscenario & "\schema.ini", False, System.Text.Encoding.Default)
+        Using StrWIni As New StreamWriter(Me.rutaEscenario & "\schema.ini", False, System.Text.Encoding.Default)
             StrWIni.WriteLine("[exportar.csv]")
             StrWIni.WriteLine("DecimalSymbol = .")
             StrWIni.WriteLine("ColNameHeader = True")
@@ -1559,7 +1559,7 @@ Fechas_Leidas:
         Dim mens As Integer
         ' Paths below are built by appending "\" to this folder.
         rutaEscenario = rutaEscenario.TrimEnd("\")
-        If IO.File.Exists("" & rutaEscenario & "\gdgescal.xls") Then
+        If IO.File.Exists(rutaEscenario & "\gdgescal.xls") Then
             mens = MsgBox("¿Desea crear un nuevo gráfico dinámico? Si pulsa en 'Sí', se creará uno nuevo, si por el contrario pulsa en 'No', se actualizará.", MsgBoxStyle.YesNo)
             If mens = vbYes Then
                 CreaNuevoGD = True
@@ -1577,7 +1577,7 @@ Fechas_Leidas:
             Try
                 ' If the old workbook cannot be deleted, the process stops, since the template
                 ' could not be copied over it.
-                If IO.File.Exists("" & rutaEscenario & "\gdgescal.xls") Then File.Delete("" & rutaEscenario & "\gdgescal.xls")
+                If IO.File.Exists(rutaEscenario & "\gdgescal.xls") Then File.Delete(rutaEscenario & "\gdgescal.xls")
             Catch ex As Exception
                 MsgBox("Se ha producido un error. Posiblemente el Excel con el Gráfico Dinámico esté abierto. Cierrelo y vuelva a intentarlo.", MsgBoxStyle.Critical)
                 Exit Sub
@@ -1585,7 +1585,7 @@ Fechas_Leidas:
 
             Try
                 ' Deleted first because CrearBDnuevoGD copies the template without overwriting.
-                File.Delete("" & rutaEscenario & "\gdgescal.mdb")
+                File.Delete(rutaEscenario & "\gdgescal.mdb")
             Catch ex As Exception
 
             End Try
@@ -1600,7 +1600,7 @@ Fechas_Leidas:
             CrearExcel()
             FormAvisos.Close()
         Else
-            If Not IO.File.Exists("" & rutaEscenario & "\gdgescal.mdb") Then
+            If Not IO.File.Exists(rutaEscenario & "\gdgescal.mdb") Then
                 FormAvisos.Visible = False
                 MsgBox("No existe la base de datos gdgescal.mdb, no se puede actualizar.")
                 Exit Sub
@@ -1624,7 +1624,7 @@ Fechas_Leidas:
             'Se copia la BD que ya existe con la estructura correcta.
             Try
                 ' File.Copy without overwrite fails when gdgescal.mdb already exists.
-                File.Copy("" & Application.StartupPath & "\gdgescal0.mdb", "" & rutaEscenario & "\gdgescal.mdb")
+                File.Copy(Application.StartupPath & "\gdgescal0.mdb", rutaEscenario & "\gdgescal.mdb")
             Catch ex As Exception
                 FormAvisos.Visible = False
                 MsgBox("Ha habido un error durante el proceso. Puede deberse a que el archivo gdgescal.mdb esté abierto o que no exista el archivo original gdgescal0.mdb en el directorio de Aquatool.", MsgBoxStyle.Critical)
@@ -1639,7 +1639,7 @@ Fechas_Leidas:
         If Eti = "" Then
             Return False
         Else
-            If Not EscribeBD("" & rutaEscenario & "\calidad.csv", Eti) Then
+            If Not EscribeBD(rutaEscenario & "\calidad.csv", Eti) Then
                 Return False
             Else
                 Return True
@@ -1658,7 +1658,7 @@ Fechas_Leidas:
         FormAvisos.Visible = True
 
 
-        mcBDA = New EditorBDA("" & rutaEscenario & "\gdgescal.mdb", 1)
+        mcBDA = New EditorBDA(rutaEscenario & "\gdgescal.mdb", 1)
         mcBDA.AbrirBDA()
         ' Single quotes in the label are doubled so it stays inside the SQL string literal.
         mcBDA.InserSQL("DELETE Calidad.*, Calidad.Tipo FROM Calidad WHERE (((Calidad.Tipo)='" & Replace(eti, "'", "''") & "'));")
@@ -1756,7 +1756,7 @@ Fechas_Leidas:
 
 
         ' Written with the user's list separator, matching the Format line in schema.ini.
-        Using wrtext As New StreamWriter("" & rutaEscenario & "\calidad_GD.csv", False, System.Text.Encoding.Default)
+        Using wrtext As New StreamWriter(rutaEscenario & "\calidad_GD.csv", False, System.Text.Encoding.Default)
             wrtext.WriteLine("Contaminante" & originalListSeparator & "Fecha" & originalListSeparator & "Elemento" & originalListSeparator & "Valor" & originalListSeparator & "Tipo")
             For Each myrow As DataRow In dtset.Tables("Calidad").Rows
                 Dim lin As String = ""
@@ -1771,7 +1771,7 @@ Fechas_Leidas:
 
         ' Columns are typed explicitly so the text driver reads Fecha as a date and Valor as a
         ' number.
-        Using schematext As New StreamWriter("" & rutaEscenario & "\schema.ini", False, System.Text.Encoding.Default)
+        Using schematext As New StreamWriter(rutaEscenario & "\schema.ini", False, System.Text.Encoding.Default)
 
             schematext.WriteLine("[calidad_GD.csv]")
             schematext.WriteLine("DecimalSymbol = .")
@@ -1803,12 +1803,12 @@ Fechas_Leidas:
             Exit Function
         End Try
         Try
-            File.Delete("" & rutaEscenario & "\calidad_GD.csv")
+            File.Delete(rutaEscenario & "\calidad_GD.csv")
         Catch ex As Exception
 
         End Try
         Try
-            File.Delete("" & rutaEscenario & "\schema.ini")
+            File.Delete(rutaEscenario & "\schema.ini")
         Catch ex As Exception
 
         End Try
@@ -1825,12 +1825,12 @@ Fechas_Leidas:
 
         If respuesta <> "" Then
 
-            If IO.File.Exists("" & rutaEscenario & "\" & respuesta) = False Then
-                MsgBox("No se encuentra ela archivo de observados en: " & "" & rutaEscenario & "\" & respuesta)
+            If IO.File.Exists(rutaEscenario & "\" & respuesta) = False Then
+                MsgBox("No se encuentra ela archivo de observados en: " & rutaEscenario & "\" & respuesta)
                 Return False
             Else
                 ' A fixed label, so observed rows from a previous run are replaced.
-                If Not EscribeBD("" & rutaEscenario & "\" & respuesta, "Observado") Then Return False
+                If Not EscribeBD(rutaEscenario & "\" & respuesta, "Observado") Then Return False
             End If
         End If
         Return True
@@ -1841,7 +1841,7 @@ Fechas_Leidas:
         FormAvisos.Visible = True
 
         Try
-            File.Copy("" & Application.StartupPath & "\gdgescal0.xls", "" & rutaEscenario & "\gdgescal.xls")
+            File.Copy(Application.StartupPath & "\gdgescal0.xls", rutaEscenario & "\gdgescal.xls")
         Catch ex As Exception
             FormAvisos.Visible = False
             MsgBox("Ha habido un error durante el proceso. Puede deberse a que el archivo gdgescal.xls esté abierto o que no exista el archivo original gdgescal0.xls en el directorio de Aquatool.", MsgBoxStyle.Critical)
@@ -1853,7 +1853,7 @@ Fechas_Leidas:
         Try
             ' Excel stays hidden while the workbook macros run in this order, with conexion
             ' receiving the scenario folder.
-            obJCarga = ObjetoExcel.Workbooks.Open("" & rutaEscenario & "\gdgescal.xls")
+            obJCarga = ObjetoExcel.Workbooks.Open(rutaEscenario & "\gdgescal.xls")
             ObjetoExcel.Visible = False
             ObjetoExcel.Run("conexion", "" & rutaEscenario)
             ObjetoExcel.Run("creagraficodinamico")
