@@ -673,7 +673,7 @@ Public Class ControlDatosLib
                     ' 1, 2, 1.
                     If Per Is Nothing Then
 
-                        Dim PlantillaConsulta As System.Data.DataView = Me.DT_Datos_Series.Select().CopyToDataTable().DefaultView
+                        Dim PlantillaConsulta As DataView = Me.DT_Datos_Series.Select().CopyToDataTable().DefaultView
                         Dim DT_NomDesplegabVal As DataTable
                         DT_NomDesplegabVal = PlantillaConsulta.ToTable(True, Me.DT_Datos_Series.Columns(i - 1).ColumnName)
 
@@ -709,7 +709,7 @@ Public Class ControlDatosLib
                 For i = 1 To contador
                     If Per Is Nothing Then
 
-                        Dim PlantillaConsulta As System.Data.DataView = Me.DT_Datos_Series_Obs.Select().CopyToDataTable().DefaultView
+                        Dim PlantillaConsulta As DataView = Me.DT_Datos_Series_Obs.Select().CopyToDataTable().DefaultView
                         Dim DT_NomDesplegabVal As DataTable
                         DT_NomDesplegabVal = PlantillaConsulta.ToTable(True, Me.DT_Datos_Series_Obs.Columns(i - 1).ColumnName)
 
@@ -1460,12 +1460,12 @@ Fechas_Leidas:
 
         ' The temporary files are removed after the import. Failures to delete them are ignored.
         Try
-            File.Delete(System.IO.Path.Combine(rutaEscenario, "exportar.csv"))
+            File.Delete(Path.Combine(rutaEscenario, "exportar.csv"))
         Catch ex As Exception
 
         End Try
         Try
-            File.Delete(System.IO.Path.Combine(rutaEscenario, "schema.ini"))
+            File.Delete(Path.Combine(rutaEscenario, "schema.ini"))
         Catch ex As Exception
 
         End Try
@@ -1479,7 +1479,7 @@ Fechas_Leidas:
     ''' </summary>
     Private Function CrearNuevaBD() As Boolean
         Try
-            File.Copy(System.IO.Path.Combine(Application.StartupPath, "bdAQT.0"), Path.Combine(rutaEscenario, "RESULTADOS.mdb"), True)
+            File.Copy(Path.Combine(Application.StartupPath, "bdAQT.0"), Path.Combine(rutaEscenario, "RESULTADOS.mdb"), True)
         Catch ex As Exception
             MsgBox("Se ha producido un error al intentar copiar la base de datos por defecto.", MsgBoxStyle.Critical)
             Return False
