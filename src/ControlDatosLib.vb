@@ -492,7 +492,7 @@ Public Class ControlDatosLib
                     ' A line of n quoted names splits on quotes into 2n+1 pieces. For "Fecha" "S1"
                     ' "S2", that is 7 pieces: 7/2-0.5 gives 3 names, and with 1 X column that
                     ' leaves 2 series.
-                    If numResult <> NuevaSerie.Length / 2.0# - 0.5 - numColumFech Then ' esta es la que debería ser igual que la del comando numseries
+                    If numResult <> NuevaSerie.Length / 2 - 0.5 - numColumFech Then ' esta es la que debería ser igual que la del comando numseries
                         MsgBox("El número de nombres que aparecen en la etiqueta títulos <TITULOS> no coincide con el número de series.", MsgBoxStyle.Critical, "Atención")
                         LectCorrecta = False
                         Exit Sub
@@ -508,8 +508,8 @@ Public Class ControlDatosLib
 
                         ' Name k sits at piece 2k+1. Starting at numColumFech skips the X-column
                         ' headers.
-                        For acumul = numColumFech To NuevaSerie.Length / 2.0# - 1.5
-                            MatrixTitulos(i - 1, acumul - numColumFech) = NuevaSerie(2.0# * acumul + 1.0#)
+                        For acumul = numColumFech To NuevaSerie.Length / 2 - 1.5
+                            MatrixTitulos(i - 1, acumul - numColumFech) = NuevaSerie(2 * acumul + 1)
                         Next
                     Next
 
@@ -1190,7 +1190,7 @@ Fechas_Leidas:
                         For j = 0 To numColumFech - 1
                             Elementos(i) = Elementos(i) & valores(j, i) & "-"
                         Next
-                        Elementos(i) = Elementos(i).TrimEnd(Chr(45))
+                        Elementos(i) = Elementos(i).TrimEnd("-"c)
                     Next
                     If observad = False Then
 
