@@ -269,17 +269,17 @@ Public Class ControlDatosLib
                 If TituloVentana = "" Or TituloVentana = "False" Then
                     TituloVentana = "eGraf"
                 Else
-                    Dim TituloVentana2 As Boolean = False
+                    Dim TituloEntreComillas As Boolean = False
                     Dim TS As String() = TituloVentana.Split(vbNewLine)
                     For i = 0 To TS.Length - 1
                         Dim Dos_Comillas() As String = Split(TS(i), Chr(34))
                         If Dos_Comillas.Length > 1 Then
                             TituloVentana = Dos_Comillas(1)
-                            TituloVentana2 = True
+                            TituloEntreComillas = True
                             Exit For
                         End If
                     Next
-                    If Not TituloVentana2 Then
+                    If Not TituloEntreComillas Then
                         If TS.Length = 1 Then TituloVentana = TS(0)
                     End If
                 End If
